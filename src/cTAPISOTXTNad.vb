@@ -141,7 +141,7 @@ Public Class cTAPISOTXTNad
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.Operacion, GetType(String))
                 .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.Operacion).MaxLength = 1
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.Vencimiento, GetType(String))
-                .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.Operacion).MaxLength = 4
+                .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.Vencimiento).MaxLength = 4
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.Moneda, GetType(Short))
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.Monto, GetType(Decimal))
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.MontoImp, GetType(Decimal))
@@ -162,7 +162,7 @@ Public Class cTAPISOTXTNad
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.Hora, GetType(String))
                 .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.Hora).MaxLength = 8
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.FechaHoraTrans, GetType(String))
-                .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.Hora).MaxLength = 10
+                .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.FechaHoraTrans).MaxLength = 10
 
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.Fecha, GetType(Date))
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.Procesada, GetType(Boolean))
@@ -226,7 +226,7 @@ Public Class cTAPISOTXTNad
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.TipoConexion, GetType(String))
                 .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.TipoConexion).MaxLength = 1
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.MensajeIso, GetType(String))
-                .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.VersionCli).MaxLength = 2048
+                .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.MensajeIso).MaxLength = 2048
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.InfAdicionalC48, GetType(String))
                 .Item(cTAPISOTXTNad.Ms.TAPunto.Cp.InfAdicionalC48).MaxLength = 252
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.TicketOriginal, GetType(Integer))
