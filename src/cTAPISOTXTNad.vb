@@ -114,7 +114,6 @@ Public Class cTAPISOTXTNad
         ' fields.
         Dim dtEst As New DataTable("TAPunto")
         With dtEst
-            Dim ColumnDT As New DataColumn
             .TableName = "TAPunto"
             With .Columns
                 .Add(cTAPISOTXTNad.Ms.TAPunto.Cp.Empresa, GetType(String))
@@ -342,8 +341,7 @@ Public Class cTAPISOTXTNad
                     ' A new column must be added there and in NumCampoTarjeta, or excluded in
                     ' CampoTarjeta, because an unlisted name is written under number 0, the
                     ' header's number.
-                    Dim Nro As Short = CampoNumero(Registro.Table.TableName.ToUpper, Campo.ColumnName)
-                    Numero = Nro.ToString
+                    Numero = CampoNumero(Registro.Table.TableName.ToUpper, Campo.ColumnName).ToString
                     If CampoMensaje(Registro.Table.TableName.ToUpper, Campo.ColumnName) Then
                         Dim TipoDato As String = Registro.Table.Columns.Item(Campo.ColumnName).DataType.ToString
                         If TipoDato = GetType(Boolean).ToString Then
