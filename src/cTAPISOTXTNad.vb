@@ -477,13 +477,13 @@ Public Class cTAPISOTXTNad
         Return RtaOK
     End Function
     Private Function ExisteCampo(ByVal Campo As String, ByVal Reg As DataRow) As Boolean
-        Dim Str As DataColumn
+        Dim Columna As DataColumn
         Dim Rta As Boolean = False
         ' A blank name returns False without scanning the columns.
         If Trim(Campo) = "" Then Exit Function
-        For Each Str In Reg.Table.Columns
+        For Each Columna In Reg.Table.Columns
             ' Unlike the Select Case lookups, this comparison ignores case.
-            If Str.ColumnName.ToUpper = Campo.ToUpper Then
+            If Columna.ColumnName.ToUpper = Campo.ToUpper Then
                 Rta = True
                 Exit For
             End If
